@@ -33,6 +33,16 @@ Partial Public Class WindowMain
     ''' check.
     ''' </summary>
     Private Const ImageType As String = ".jpg;.jpeg;.bmp;.png;.gif;.tif;.tiff;.wdp"
+
+    Public Sub New()
+        InitializeComponent()
+        MySetting = New DalleRoFunction.PhotoBon.mySetting
+        ImageList = New DalleRoFunction.PhotoBon.T_ImageList
+        ListBox_ImageList.ItemsSource = ImageList
+        myStoryboardNeedApply = FindResource("myStoryboardNeedApply")
+        myStoryboardNeedApplyStop = FindResource("myStoryboardNeedApplyStop")
+        ShowFrame()
+    End Sub
     '=============================================================================================================================================================================
     '=============================================================================================================================================================================
 
@@ -450,6 +460,44 @@ Partial Public Class WindowMain
 
     End Sub
     ''' <summary>
+    ''' Puts the image files among FileNames into the list, after emptying it unless AddImage, and
+    ''' selects the first of them. With no image file among them the list stays as it was.
+    ''' </summary>
+    Private Sub OpenFileNames(ByVal FileNames() As String, ByVal AddImage As Boolean)
+        Dim Images() As String = FileNames.Where(Function(s) ImageType.Contains(New FileInfo(s).Extension.ToLower)).ToArray
+        If Images.Length > 0 Then
+            If Not AddImage Then ImageList.Clear()
+            Dim First As Integer = ImageList.Count
+            For Each s As String In Images
+                ImageList.Add(New T_Image With {.FileName = s, .ImageIndex = ImageList.Count})
+            Next
+            ListBox_ImageList.SelectedIndex = First
+        End If
+        Main_UI_Show()
+        ShowFrame()
+    End Sub
+    Private Sub HelpOpen_Hide()
+        Grid_HelpOpen.Visibility = Visibility.Collapsed
+    End Sub
+    Private Sub Main_UI_Hide()
+        Grid_ctrl.Visibility = Visibility.Hidden
+        gridInfo.Visibility = Visibility.Hidden
+    End Sub
+    Private Sub Main_UI_Show()
+        Grid_ctrl.Visibility = Visibility.Visible
+        gridInfo.Visibility = Visibility.Visible
+    End Sub
+    ''' <summary>
+    ''' The open-help panel shows while no image is shown.
+    ''' </summary>
+    Private Sub ShowFrame()
+        If Image_source.Source Is Nothing Then
+            Grid_HelpOpen.Visibility = Visibility.Visible
+        Else
+            Grid_HelpOpen.Visibility = Visibility.Collapsed
+        End If
+    End Sub
+    ''' <summary>
     ''' Counts the resize presets whose width W is reached by the longer side. For example, a
     ''' 3000x2000 image with presets of 800, 1600 and 4000 gives 2.
     ''' </summary>
@@ -572,6 +620,46 @@ Partial Public Class WindowMain
         ReGetIndexInImageList()
     End Sub
 
+
+    Private Sub imageStreamSource_close()
+        If imageStreamSource IsNot Nothing Then
+            imageStreamSource.Close()
+            imageStreamSource = Nothing
+        End If
+    End Sub
+    ''' <summary>
+    ''' Shows the selected image, its info and the range of its sizes. The metadata is read from a
+    ''' BitmapFrame of the same file, as a BitmapImage gives none.
+    ''' </summary>
+    Private Sub ChangeImage()
+        Dim Image As T_Image = ListBox_ImageList.SelectedItem
+        Try
+            Dim Frame As Media.Imaging.BitmapFrame, Info As String
+            Using Stream As New FileStream(Image.FileName, FileMode.Open, FileAccess.Read, FileShare.Read)
+                Frame = Media.Imaging.BitmapFrame.Create(Stream, Media.Imaging.BitmapCreateOptions.None, Media.Imaging.BitmapCacheOption.None)
+                Info = Image.Name & "    " & Frame.PixelWidth & " x " & Frame.PixelHeight & GetImageMatadata(Frame.Metadata)
+            End Using
+            Image_source.Source = OpenSourceImageForUI(Image.FileName)
+            DockImageInfo.Children.Clear()
+            DockImageInfo.Children.Add(New TextBlock With {.Text = Info, .TextWrapping = TextWrapping.Wrap})
+            Slider_ImageSize.Maximum = GetImageResizeCount(Frame.PixelWidth, Frame.PixelHeight)
+            Slider_ImageSize.Value = Slider_ImageSize.Maximum
+        Catch ex As Exception
+            ChangeImage_Nothing()
+        End Try
+    End Sub
+    Private Sub ChangeImage_Nothing()
+        Image_source.Source = Nothing
+        imageStreamSource_close()
+        DockImageInfo.Children.Clear()
+    End Sub
+    Private Sub CheckBox_ImageInfo_Checked(sender As Object, e As RoutedEventArgs) Handles CheckBox_ImageInfo.Checked, CheckBox_ImageInfo.Unchecked
+        If CheckBox_ImageInfo.IsChecked Then
+            DockImageInfo.Visibility = Visibility.Visible
+        Else
+            DockImageInfo.Visibility = Visibility.Collapsed
+        End If
+    End Sub
 
     ''' <summary>
     ''' The previous preview stream is closed first. The new one stays open in the field until the

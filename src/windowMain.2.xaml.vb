@@ -173,4 +173,290 @@ Partial Public Class WindowMain
         ' renamed handler must therefore be renamed wherever its name is supplied as a string.
         Return System.Delegate.CreateDelegate(delegateType, Me, handler)
     End Function
+    Private _contentLoaded As Boolean
+
+    <System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
+    Sub System_Windows_Markup_IComponentConnector_Connect(ByVal connectionId As Integer, ByVal target As Object) Implements System.Windows.Markup.IComponentConnector.Connect
+        If (connectionId = 1) Then
+            AddHandler CType(target,WindowMain).DragEnter, New System.Windows.DragEventHandler(AddressOf Me.MainUI_DragEnter)
+            AddHandler CType(target,WindowMain).Drop, New System.Windows.DragEventHandler(AddressOf Me.MainUI_Drop)
+            Return
+        End If
+        If (connectionId = 2) Then
+            AddHandler CType(target,System.Windows.Controls.Button).Click, New System.Windows.RoutedEventHandler(AddressOf Me.Button_open_Click)
+            Return
+        End If
+        If (connectionId = 3) Then
+            AddHandler CType(target,System.Windows.Controls.Button).Click, New System.Windows.RoutedEventHandler(AddressOf Me.Button_AddImage_Click)
+            Return
+        End If
+        If (connectionId = 4) Then
+            Me.MyTextad = CType(target,Photo_Sysatec.MyTextad)
+            Return
+        End If
+        If (connectionId = 5) Then
+            Me.ListBox_ImageList = CType(target,System.Windows.Controls.ListBox)
+            Return
+        End If
+        If (connectionId = 7) Then
+            Me.GridSplitterImageList = CType(target,System.Windows.Controls.GridSplitter)
+            Return
+        End If
+        If (connectionId = 8) Then
+            Me.G_image = CType(target,System.Windows.Controls.Grid)
+            Return
+        End If
+        If (connectionId = 9) Then
+            Me.Grid_Image = CType(target,System.Windows.Controls.Grid)
+            Return
+        End If
+        If (connectionId = 10) Then
+            Me.Grid_ImageColumn_source = CType(target,System.Windows.Controls.ColumnDefinition)
+            Return
+        End If
+        If (connectionId = 11) Then
+            Me.Grid_ImageColumn_output = CType(target,System.Windows.Controls.ColumnDefinition)
+            Return
+        End If
+        If (connectionId = 12) Then
+            Me.Border_Source = CType(target,System.Windows.Controls.Border)
+            Return
+        End If
+        If (connectionId = 13) Then
+            Me.Image_source = CType(target,System.Windows.Controls.Image)
+            Return
+        End If
+        If (connectionId = 14) Then
+            Me.Image_ShowLight = CType(target,System.Windows.Controls.Image)
+            Return
+        End If
+        If (connectionId = 15) Then
+            Me.TextBlock_ImageSource = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 16) Then
+            Me.GridSplitterImageSource = CType(target,System.Windows.Controls.GridSplitter)
+            Return
+        End If
+        If (connectionId = 17) Then
+            Me.Grid_ImageOutput = CType(target,System.Windows.Controls.Grid)
+            Return
+        End If
+        If (connectionId = 18) Then
+            Me.Border_Output = CType(target,System.Windows.Controls.Border)
+            Return
+        End If
+        If (connectionId = 19) Then
+            Me.Image_output = CType(target,System.Windows.Controls.Image)
+            Return
+        End If
+        If (connectionId = 20) Then
+            Me.TextBlock_ImageOutput = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 21) Then
+            Me.Grid_HelpOpen = CType(target,System.Windows.Controls.DockPanel)
+            Return
+        End If
+        If (connectionId = 22) Then
+            Me.TextBlock_HelpOpen = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 23) Then
+            Me.DockImageInfo = CType(target,System.Windows.Controls.DockPanel)
+            Return
+        End If
+        If (connectionId = 24) Then
+            Me.gridInfo = CType(target,System.Windows.Controls.Grid)
+            Return
+        End If
+        If (connectionId = 25) Then
+            Me.ImageBar = CType(target,Photo_Sysatec.UserControlImageBar)
+            Return
+        End If
+        If (connectionId = 26) Then
+            Me.Button_Zoomout = CType(target,System.Windows.Controls.Button)
+            Return
+        End If
+        If (connectionId = 27) Then
+            Me.Slider_zoom = CType(target,System.Windows.Controls.Slider)
+            Return
+        End If
+        If (connectionId = 28) Then
+            Me.Button_Zoomin = CType(target,System.Windows.Controls.Button)
+            Return
+        End If
+        If (connectionId = 29) Then
+            Me.ButtonAutoSize = CType(target,System.Windows.Controls.Button)
+            Return
+        End If
+        If (connectionId = 30) Then
+            Me.ButtonRoateL = CType(target,System.Windows.Controls.Button)
+            Return
+        End If
+        If (connectionId = 31) Then
+            Me.ButtonRoateR = CType(target,System.Windows.Controls.Button)
+            Return
+        End If
+        If (connectionId = 32) Then
+            Me.ButtonCrop = CType(target,System.Windows.Controls.Button)
+            Return
+        End If
+        If (connectionId = 33) Then
+            Me.ButtonShowLight = CType(target,System.Windows.Controls.CheckBox)
+            Return
+        End If
+        If (connectionId = 34) Then
+            Me.CheckBox_ImageInfo = CType(target,System.Windows.Controls.CheckBox)
+            Return
+        End If
+        If (connectionId = 35) Then
+            Me.Grid_ctrl = CType(target,System.Windows.Controls.Grid)
+            Return
+        End If
+        If (connectionId = 36) Then
+            Me.TextBlock_ResizeText = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 37) Then
+            Me.Slider_ImageSize = CType(target,System.Windows.Controls.Slider)
+            Return
+        End If
+        If (connectionId = 38) Then
+            Me.Label_ImageSize2 = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 39) Then
+            Me.Label_ImageSize1 = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 40) Then
+            Me.Label_ColorStyle = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 41) Then
+            Me.ListBox_ColorStyle = CType(target,System.Windows.Controls.ListBox)
+            Return
+        End If
+        If (connectionId = 42) Then
+            Me.Label_StyleValue = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 43) Then
+            Me.EffectLevel = CType(target,Photo_Sysatec.UC_EffectLevel)
+            Return
+        End If
+        If (connectionId = 44) Then
+            Me.Label_StyleValue1 = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 45) Then
+            Me.Label_StyleValue2 = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 46) Then
+            Me.Label_StyleValue3 = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 47) Then
+            Me.Label_Light = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 48) Then
+            Me.Slider_Light = CType(target,System.Windows.Controls.Slider)
+            Return
+        End If
+        If (connectionId = 49) Then
+            Me.Label_Light2 = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 50) Then
+            Me.Label_Light1 = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 51) Then
+            Me.Label_WhiteBlance = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 52) Then
+            Me.Slider_WhiteBlance = CType(target,System.Windows.Controls.Slider)
+            Return
+        End If
+        If (connectionId = 53) Then
+            Me.Label_WhiteBlance2 = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 54) Then
+            Me.Label_WhiteBlance1 = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 55) Then
+            Me.grid2 = CType(target,System.Windows.Controls.Grid)
+            Return
+        End If
+        If (connectionId = 56) Then
+            Me.Button_Apply = CType(target,System.Windows.Controls.Button)
+            Return
+        End If
+        If (connectionId = 57) Then
+            Me.Button_ApplyAll = CType(target,System.Windows.Controls.Button)
+            Return
+        End If
+        If (connectionId = 58) Then
+            Me.Button_compare = CType(target,System.Windows.Controls.Button)
+            Return
+        End If
+        If (connectionId = 59) Then
+            Me.Grid_HelpApply = CType(target,System.Windows.Controls.DockPanel)
+            Return
+        End If
+        If (connectionId = 60) Then
+            Me.rectangle = CType(target,System.Windows.Shapes.Rectangle)
+            Return
+        End If
+        If (connectionId = 61) Then
+            Me.TextBlock_HelpApply = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 62) Then
+            Me.MsgGrid = CType(target,System.Windows.Controls.Grid)
+            Return
+        End If
+        If (connectionId = 63) Then
+            Me.grid1 = CType(target,System.Windows.Controls.Grid)
+            Return
+        End If
+        If (connectionId = 64) Then
+            Me.ViewBox_Progress = CType(target,System.Windows.Controls.Viewbox)
+            Return
+        End If
+        If (connectionId = 65) Then
+            Me.Path_Progress1 = CType(target,System.Windows.Shapes.Path)
+            Return
+        End If
+        If (connectionId = 66) Then
+            Me.Path_Progress2 = CType(target,System.Windows.Shapes.Path)
+            Return
+        End If
+        If (connectionId = 67) Then
+            Me.textBlock_ProgressTitle = CType(target,System.Windows.Controls.TextBlock)
+            Return
+        End If
+        If (connectionId = 68) Then
+            Me.ProgressBar1 = CType(target,System.Windows.Controls.ProgressBar)
+            Return
+        End If
+        If (connectionId = 69) Then
+            Me.Button_Stop = CType(target,System.Windows.Controls.Button)
+            Return
+        End If
+        Me._contentLoaded = true
+    End Sub
+
+    <System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
+    Sub System_Windows_Markup_IStyleConnector_Connect(ByVal connectionId As Integer, ByVal target As Object) Implements System.Windows.Markup.IStyleConnector.Connect
+        If (connectionId = 6) Then
+            AddHandler CType(target,System.Windows.Controls.Button).Click, New System.Windows.RoutedEventHandler(AddressOf Me.ImageList_Del)
+        End If
+    End Sub
 End Class
