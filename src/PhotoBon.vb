@@ -52,6 +52,52 @@ Namespace DalleRoFunction.PhotoBon
                 RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("ImageIndex"))
             End Set
         End Property
+
+        ''' <summary>
+        ''' 0, 90, 180 or 270 degrees, clockwise.
+        ''' </summary>
+        Public Rotation As Integer
+
+        ''' <summary>
+        ''' The part of the image that is kept, as fractions of its width and height.
+        ''' </summary>
+        Public Crop As New Rect(0, 0, 1, 1)
+
+        ''' <summary>
+        ''' The crop, then the rotation, of the image decoded from this item's file.
+        ''' </summary>
+        Public Function Transform(ByVal Source As BitmapSource) As BitmapSource
+            Dim Part As New Int32Rect(Int(Crop.X * Source.PixelWidth), Int(Crop.Y * Source.PixelHeight),
+                                      Math.Max(1, Int(Crop.Width * Source.PixelWidth)), Math.Max(1, Int(Crop.Height * Source.PixelHeight)))
+            Return New TransformedBitmap(New CroppedBitmap(Source, Part), New RotateTransform(Rotation))
+        End Function
     End Class
+
+    Public Module PhotoPixels
+        ''' <summary>
+        ''' Red where all three channels of the image are 250 or more, transparent elsewhere.
+        ''' </summary>
+        Public Function ShowLight(ByVal Source As BitmapSource) As BitmapSource
+            Dim Pixels() As Byte = GetPixels(Source)
+            For I = 0 To Pixels.Length - 4 Step 4
+                If Pixels(I) >= 250 AndAlso Pixels(I + 1) >= 250 AndAlso Pixels(I + 2) >= 250 Then
+                    Pixels(I) = 0 : Pixels(I + 1) = 0 : Pixels(I + 2) = 255 : Pixels(I + 3) = 255
+                Else
+                    Pixels(I + 3) = 0
+                End If
+            Next
+            Return BitmapSource.Create(Source.PixelWidth, Source.PixelHeight, Source.DpiX, Source.DpiY, PixelFormats.Bgra32, Nothing, Pixels, Source.PixelWidth * 4)
+        End Function
+
+        ''' <summary>
+        ''' The image's pixels as Bgra32, row after row.
+        ''' </summary>
+        Public Function GetPixels(ByVal Source As BitmapSource) As Byte()
+            Dim Bgra As New FormatConvertedBitmap(Source, PixelFormats.Bgra32, Nothing, 0)
+            Dim Pixels(Bgra.PixelWidth * Bgra.PixelHeight * 4 - 1) As Byte
+            Bgra.CopyPixels(Pixels, Bgra.PixelWidth * 4, 0)
+            Return Pixels
+        End Function
+    End Module
 
 End Namespace

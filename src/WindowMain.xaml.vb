@@ -639,7 +639,7 @@ Partial Public Class WindowMain
                 Frame = Media.Imaging.BitmapFrame.Create(Stream, Media.Imaging.BitmapCreateOptions.None, Media.Imaging.BitmapCacheOption.None)
                 Info = Image.Name & "    " & Frame.PixelWidth & " x " & Frame.PixelHeight & GetImageMatadata(Frame.Metadata)
             End Using
-            Image_source.Source = OpenSourceImageForUI(Image.FileName)
+            ShowSourceImage(Image)
             DockImageInfo.Children.Clear()
             DockImageInfo.Children.Add(New TextBlock With {.Text = Info, .TextWrapping = TextWrapping.Wrap})
             Slider_ImageSize.Maximum = GetImageResizeCount(Frame.PixelWidth, Frame.PixelHeight)
@@ -647,6 +647,53 @@ Partial Public Class WindowMain
         Catch ex As Exception
             ChangeImage_Nothing()
         End Try
+    End Sub
+    ''' <summary>
+    ''' Shows the item's file cropped and turned as the item keeps it, with the light marks over it
+    ''' while Show light is checked.
+    ''' </summary>
+    Private Sub ShowSourceImage(ByVal Image As T_Image)
+        Image_source.Source = Image.Transform(OpenSourceImageForUI(Image.FileName))
+        ButtonShowLight_Checked(Nothing, Nothing)
+    End Sub
+    Private Sub Button_Zoomin_Click(sender As Object, e As RoutedEventArgs) Handles Button_Zoomin.Click
+        If Image_source.Source IsNot Nothing Then Slider_zoom.Value += 1
+    End Sub
+    Private Sub Button_Zoomout_Click(sender As Object, e As RoutedEventArgs) Handles Button_Zoomout.Click
+        If Image_source.Source IsNot Nothing Then Slider_zoom.Value -= 1
+    End Sub
+    Private Sub ButtonAutoSize_Click(sender As Object, e As RoutedEventArgs) Handles ButtonAutoSize.Click
+        If Image_source.Source IsNot Nothing Then Slider_zoom.Value = 1
+    End Sub
+    Private Sub ButtonRoate_Click(sender As Object, e As RoutedEventArgs) Handles ButtonRoateL.Click, ButtonRoateR.Click
+        If Image_source.Source Is Nothing Then Exit Sub
+        Dim Image As T_Image = ListBox_ImageList.SelectedItem
+        If sender Is ButtonRoateL Then
+            Image.Rotation = (Image.Rotation + 270) Mod 360
+        Else
+            Image.Rotation = (Image.Rotation + 90) Mod 360
+        End If
+        ShowSourceImage(Image)
+    End Sub
+    ''' <summary>
+    ''' Keeps the centred 1/zoom of the kept part in each direction, which is what the zoomed
+    ''' preview shows, then goes back to fit.
+    ''' </summary>
+    Private Sub ButtonCrop_Click(sender As Object, e As RoutedEventArgs) Handles ButtonCrop.Click
+        If Image_source.Source Is Nothing OrElse Slider_zoom.Value = 1 Then Exit Sub
+        Dim Image As T_Image = ListBox_ImageList.SelectedItem
+        Dim Zoom As Double = Slider_zoom.Value, Crop As Rect = Image.Crop
+        Image.Crop = New Rect(Crop.X + Crop.Width * (1 - 1 / Zoom) / 2, Crop.Y + Crop.Height * (1 - 1 / Zoom) / 2, Crop.Width / Zoom, Crop.Height / Zoom)
+        Slider_zoom.Value = 1
+        ShowSourceImage(Image)
+    End Sub
+    Private Sub ButtonShowLight_Checked(sender As Object, e As RoutedEventArgs) Handles ButtonShowLight.Checked, ButtonShowLight.Unchecked
+        If ButtonShowLight.IsChecked AndAlso Image_source.Source IsNot Nothing Then
+            Image_ShowLight.Source = ShowLight(Image_source.Source)
+            Image_ShowLight.Visibility = Visibility.Visible
+        Else
+            Image_ShowLight.Visibility = Visibility.Collapsed
+        End If
     End Sub
     Private Sub ChangeImage_Nothing()
         Image_source.Source = Nothing
