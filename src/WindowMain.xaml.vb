@@ -29,6 +29,13 @@ Partial Public Class WindowMain
     Dim imageStreamSource As FileStream
 
     ''' <summary>
+    ''' While True, a shown output has its source beside it.
+    ''' </summary>
+    Dim ShowCompare As Boolean
+
+    Dim WithEvents ApplyAllWorker As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True, .WorkerSupportsCancellation = True}
+
+    ''' <summary>
     ''' This one semicolon-joined list drives both the dialog filter and the drag-and-drop extension
     ''' check.
     ''' </summary>
@@ -488,7 +495,8 @@ Partial Public Class WindowMain
         gridInfo.Visibility = Visibility.Visible
     End Sub
     ''' <summary>
-    ''' The open-help panel shows while no image is shown.
+    ''' The open-help panel shows while no image is shown. An output shows alone, or with the
+    ''' source beside it while comparing; without one the source shows alone.
     ''' </summary>
     Private Sub ShowFrame()
         If Image_source.Source Is Nothing Then
@@ -496,6 +504,10 @@ Partial Public Class WindowMain
         Else
             Grid_HelpOpen.Visibility = Visibility.Collapsed
         End If
+        Dim Star As New GridLength(1, GridUnitType.Star)
+        Grid_ImageColumn_source.Width = If(Image_output.Source Is Nothing OrElse ShowCompare, Star, New GridLength(0))
+        Grid_ImageColumn_output.Width = If(Image_output.Source Is Nothing, New GridLength(0), Star)
+        GridSplitterImageSource.Visibility = If(Image_output.Source IsNot Nothing AndAlso ShowCompare, Visibility.Visible, Visibility.Collapsed)
     End Sub
     ''' <summary>
     ''' Counts the resize presets whose width W is reached by the longer side. For example, a
@@ -644,6 +656,7 @@ Partial Public Class WindowMain
             DockImageInfo.Children.Add(New TextBlock With {.Text = Info, .TextWrapping = TextWrapping.Wrap})
             Slider_ImageSize.Maximum = GetImageResizeCount(Frame.PixelWidth, Frame.PixelHeight)
             Slider_ImageSize.Value = Slider_ImageSize.Maximum
+            ShowOutputImage()
         Catch ex As Exception
             ChangeImage_Nothing()
         End Try
@@ -697,6 +710,7 @@ Partial Public Class WindowMain
     End Sub
     Private Sub ChangeImage_Nothing()
         Image_source.Source = Nothing
+        Image_output.Source = Nothing
         imageStreamSource_close()
         DockImageInfo.Children.Clear()
     End Sub
@@ -744,6 +758,67 @@ Partial Public Class WindowMain
         Return (returnSource)
     End Function
 
+    ''' <summary>
+    ''' Shows the output of the selected image, if it has one.
+    ''' </summary>
+    Private Sub ShowOutputImage()
+        Dim Image As T_Image = ListBox_ImageList.SelectedItem
+        If Image Is Nothing OrElse Image.OutputFile Is Nothing Then
+            Image_output.Source = Nothing
+        Else
+            Image_output.Source = OpenOutputImageForUI(Image.OutputFile, 96, 96)
+        End If
+        ShowFrame()
+    End Sub
+    ''' <summary>
+    ''' The window's values for Apply and Apply all. A size below the slider's top is that preset's
+    ''' longer side; the top keeps the original size.
+    ''' </summary>
+    Private Function GetApplySetting() As T_ApplySetting
+        Dim Size As Integer = Slider_ImageSize.Value
+        GetApplySetting = New T_ApplySetting With {.Style = ListBox_ColorStyle.SelectedIndex, .Level = EffectLevel.Level, .Light = Slider_Light.Value, .WhiteBalance = Slider_WhiteBlance.Value}
+        If Size < Slider_ImageSize.Maximum Then GetApplySetting.ResizeW = MySetting.ResizeList(Size).W
+    End Function
+    Private Sub Button_Apply_Click(sender As Object, e As RoutedEventArgs) Handles Button_Apply.Click
+        If Image_source.Source Is Nothing Then Exit Sub
+        GetApplySetting().Apply(ListBox_ImageList.SelectedItem)
+        ShowOutputImage()
+        myStoryboardNeedApply.Stop(Me)
+        myStoryboardNeedApplyStop.Begin(Me)
+    End Sub
+    Private Sub Button_ApplyAll_Click(sender As Object, e As RoutedEventArgs) Handles Button_ApplyAll.Click
+        If Image_source.Source Is Nothing OrElse ApplyAllWorker.IsBusy Then Exit Sub
+        ProgressBar1.Maximum = ImageList.Count
+        ProgressBar1.Value = 0
+        MsgGrid.Visibility = Visibility.Visible
+        ApplyAllWorker.RunWorkerAsync(New Object() {GetApplySetting(), ImageList.ToArray})
+    End Sub
+    Private Sub ApplyAllWorker_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles ApplyAllWorker.DoWork
+        Dim Setting As T_ApplySetting = e.Argument(0)
+        Dim Images() As T_Image = e.Argument(1)
+        For I = 0 To Images.Length - 1
+            If ApplyAllWorker.CancellationPending Then Exit For
+            ApplyAllWorker.ReportProgress(I, Images.Length)
+            Setting.Apply(Images(I))
+        Next
+    End Sub
+    Private Sub ApplyAllWorker_ProgressChanged(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs) Handles ApplyAllWorker.ProgressChanged
+        textBlock_ProgressTitle.Text = e.ProgressPercentage + 1 & " / " & e.UserState
+        ProgressBar1.Value = e.ProgressPercentage
+    End Sub
+    Private Sub ApplyAllWorker_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles ApplyAllWorker.RunWorkerCompleted
+        MsgGrid.Visibility = Visibility.Collapsed
+        ShowOutputImage()
+    End Sub
+    Private Sub Button_Stop_Click(sender As Object, e As RoutedEventArgs) Handles Button_Stop.Click
+        ApplyAllWorker.CancelAsync()
+    End Sub
+    Private Sub Button_compare_Click(sender As Object, e As RoutedEventArgs) Handles Button_compare.Click
+        If Image_source.Source Is Nothing Then Exit Sub
+        ShowCompare = Not ShowCompare
+        ShowFrame()
+    End Sub
+
 #Region "软件选项相关函数"
 
 
@@ -767,6 +842,14 @@ Partial Public Class WindowMain
         ShowFrame()
     End Sub
 
+
+    ''' <summary>
+    ''' Also runs inside InitializeComponent, when the XAML selects the first style, before the
+    ''' storyboards are there.
+    ''' </summary>
+    Private Sub ListBox_ColorStyle_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ListBox_ColorStyle.SelectionChanged
+        If myStoryboardNeedApply IsNot Nothing AndAlso Image_source.Source IsNot Nothing Then myStoryboardNeedApply.Begin(Me, True)
+    End Sub
 
 #End Region
 End Class
