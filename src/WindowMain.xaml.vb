@@ -744,18 +744,21 @@ Partial Public Class WindowMain
     ''' </summary>
     Private Function OpenOutputImageForUI(ByVal FileName As String, ByVal DpiX As Integer, ByVal DpiY As Integer) As System.Windows.Media.Imaging.BitmapSource
         Dim fileStream1 As FileStream = New FileStream(FileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
-        Dim intByte(4) As Byte
-        fileStream1.Read(intByte, 0, 4)
-        Dim PicW As Integer = BitConverter.ToInt32(intByte, 0)
-        fileStream1.Read(intByte, 0, 4)
-        Dim PicH As Integer = BitConverter.ToInt32(intByte, 0)
-        ReDim intByte(fileStream1.Length - 8)
-        fileStream1.Read(intByte, 0, intByte.Length)
-        Dim returnSource As System.Windows.Media.Imaging.BitmapSource = Media.Imaging.BitmapSource.Create(PicW, PicH, DpiX, DpiY, System.Windows.Media.PixelFormats.Bgra32, Nothing, intByte, PicW * 4)
-        fileStream1.Close()
-        fileStream1.Dispose()
-        fileStream1 = Nothing
-        Return (returnSource)
+        Try
+            Dim intByte(4) As Byte
+            fileStream1.Read(intByte, 0, 4)
+            Dim PicW As Integer = BitConverter.ToInt32(intByte, 0)
+            fileStream1.Read(intByte, 0, 4)
+            Dim PicH As Integer = BitConverter.ToInt32(intByte, 0)
+            ReDim intByte(fileStream1.Length - 8)
+            fileStream1.Read(intByte, 0, intByte.Length)
+            Dim returnSource As System.Windows.Media.Imaging.BitmapSource = Media.Imaging.BitmapSource.Create(PicW, PicH, DpiX, DpiY, System.Windows.Media.PixelFormats.Bgra32, Nothing, intByte, PicW * 4)
+            Return (returnSource)
+        Finally
+            fileStream1.Close()
+            fileStream1.Dispose()
+            fileStream1 = Nothing
+        End Try
     End Function
 
     ''' <summary>
