@@ -42,13 +42,13 @@ Partial Public Class WindowMain
 
     Friend WithEvents Label_Light2 As System.Windows.Controls.TextBlock
 
-    Friend WithEvents Label_WhiteBlance As System.Windows.Controls.TextBlock
+    Friend WithEvents Label_WhiteBalance As System.Windows.Controls.TextBlock
 
-    Friend WithEvents Slider_WhiteBlance As System.Windows.Controls.Slider
+    Friend WithEvents Slider_WhiteBalance As System.Windows.Controls.Slider
 
-    Friend WithEvents Label_WhiteBlance1 As System.Windows.Controls.TextBlock
+    Friend WithEvents Label_WhiteBalance1 As System.Windows.Controls.TextBlock
 
-    Friend WithEvents Label_WhiteBlance2 As System.Windows.Controls.TextBlock
+    Friend WithEvents Label_WhiteBalance2 As System.Windows.Controls.TextBlock
 
     Friend WithEvents Label_StyleValue1 As System.Windows.Controls.TextBlock
 
@@ -90,9 +90,9 @@ Partial Public Class WindowMain
 
     Friend WithEvents ButtonAutoSize As System.Windows.Controls.Button
 
-    Friend WithEvents ButtonRoateL As System.Windows.Controls.Button
+    Friend WithEvents ButtonRotateL As System.Windows.Controls.Button
 
-    Friend WithEvents ButtonRoateR As System.Windows.Controls.Button
+    Friend WithEvents ButtonRotateR As System.Windows.Controls.Button
 
     Friend WithEvents ButtonCrop As System.Windows.Controls.Button
 
@@ -291,11 +291,11 @@ Partial Public Class WindowMain
             Return
         End If
         If (connectionId = 30) Then
-            Me.ButtonRoateL = CType(target,System.Windows.Controls.Button)
+            Me.ButtonRotateL = CType(target,System.Windows.Controls.Button)
             Return
         End If
         If (connectionId = 31) Then
-            Me.ButtonRoateR = CType(target,System.Windows.Controls.Button)
+            Me.ButtonRotateR = CType(target,System.Windows.Controls.Button)
             Return
         End If
         If (connectionId = 32) Then
@@ -375,19 +375,19 @@ Partial Public Class WindowMain
             Return
         End If
         If (connectionId = 51) Then
-            Me.Label_WhiteBlance = CType(target,System.Windows.Controls.TextBlock)
+            Me.Label_WhiteBalance = CType(target,System.Windows.Controls.TextBlock)
             Return
         End If
         If (connectionId = 52) Then
-            Me.Slider_WhiteBlance = CType(target,System.Windows.Controls.Slider)
+            Me.Slider_WhiteBalance = CType(target,System.Windows.Controls.Slider)
             Return
         End If
         If (connectionId = 53) Then
-            Me.Label_WhiteBlance2 = CType(target,System.Windows.Controls.TextBlock)
+            Me.Label_WhiteBalance2 = CType(target,System.Windows.Controls.TextBlock)
             Return
         End If
         If (connectionId = 54) Then
-            Me.Label_WhiteBlance1 = CType(target,System.Windows.Controls.TextBlock)
+            Me.Label_WhiteBalance1 = CType(target,System.Windows.Controls.TextBlock)
             Return
         End If
         If (connectionId = 55) Then

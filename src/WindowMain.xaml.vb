@@ -53,11 +53,11 @@ Partial Public Class WindowMain
     '=============================================================================================================================================================================
     '=============================================================================================================================================================================
 
-    Private Function GetImageMatadata(ByVal metadata As System.Windows.Media.Imaging.BitmapMetadata) As String
+    Private Function GetImageMetadata(ByVal metadata As System.Windows.Media.Imaging.BitmapMetadata) As String
         ' An absent metadata object gives an empty string. Each field found adds four spaces, its
         ' label and its value. Each Try block is separate, so an exception skips only the
         ' remaining fields of its own block.
-        GetImageMatadata = ""
+        GetImageMetadata = ""
         If Not metadata Is Nothing Then
             Dim getData As String
             ' Title, date, manufacturer and model share one Try, so a failure in an earlier field
@@ -68,7 +68,7 @@ Partial Public Class WindowMain
                 ' This is the fallback when the title property is empty. In VB, an empty string
                 ' also compares equal to Nothing here and below.
                 If getData = Nothing Then getData = metadata.GetQuery("/app1/ifd/{ushort=40091}")
-                If Not getData = Nothing Then GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_Title & getData.Trim
+                If Not getData = Nothing Then GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_Title & getData.Trim
                 'EXIF: 图像拍摄日期(yyyy / MM/ dd HH:mm:ss.ss)
                 getData = metadata.DateTaken
                 If getData = Nothing Then
@@ -92,15 +92,15 @@ Partial Public Class WindowMain
                         End Try
                     End If
                 End If
-                If Not getData = Nothing Then GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_DateImageTaken & getData.Trim
+                If Not getData = Nothing Then GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_DateImageTaken & getData.Trim
                 '制造厂商
                 getData = metadata.CameraManufacturer
                 If getData = Nothing Then getData = metadata.GetQuery("/app1/ifd/exif:{uint=271}")
-                If Not getData = Nothing Then GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_CameraManufacturer & getData.Trim
+                If Not getData = Nothing Then GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_CameraManufacturer & getData.Trim
                 '型号
                 getData = metadata.CameraModel
                 If getData = Nothing Then getData = metadata.GetQuery("/app1/ifd/exif:{uint=272}")
-                If Not getData = Nothing Then GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_CameraModel & getData.Trim
+                If Not getData = Nothing Then GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_CameraModel & getData.Trim
             Catch ex As Exception
             End Try
 
@@ -121,21 +121,21 @@ Partial Public Class WindowMain
                         Case "8" : getData = My.Resources.UI_Text.EXIF_ProgramMode_LandscapeMode
                         Case Else : getData = My.Resources.UI_Text.EXIF_Unknown
                     End Select
-                    GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_ProgramMode & getData.Trim
+                    GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_ProgramMode & getData.Trim
                 End If
                 '快门速度
-                getData = EXIF_CYPE_5_String(metadata.GetQuery("/app1/ifd/exif/{ushort=33434}"))
-                If getData <> Nothing Then GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_ExposureTime & getData.Trim
+                getData = EXIF_TYPE_5_String(metadata.GetQuery("/app1/ifd/exif/{ushort=33434}"))
+                If getData <> Nothing Then GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_ExposureTime & getData.Trim
                 '光圈值
-                getData = EXIF_CYPE_5_Decimal(metadata.GetQuery("/app1/ifd/exif/{ushort=33437}"))
-                If getData <> Nothing Then GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_FNumber & "F" & getData
+                getData = EXIF_TYPE_5_Decimal(metadata.GetQuery("/app1/ifd/exif/{ushort=33437}"))
+                If getData <> Nothing Then GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_FNumber & "F" & getData
             Catch ex As Exception
 
             End Try
 
             '曝光补偿
             Try
-                getData = EXIF_CYPE_10_Decimal(metadata.GetQuery("/app1/ifd/exif/{ushort=37380}"))
+                getData = EXIF_TYPE_10_Decimal(metadata.GetQuery("/app1/ifd/exif/{ushort=37380}"))
                 If getData <> Nothing Then
                     ' Only an exact zero gets the "±" sign.
                     If getData = "0" Then
@@ -144,13 +144,13 @@ Partial Public Class WindowMain
                     Else
                         getData = Strings.Left(getData, 5) & "EV"
                     End If
-                    GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_ExposureBias & getData.Trim
+                    GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_ExposureBias & getData.Trim
                 End If
 
                 '镜头焦距
-                getData = EXIF_CYPE_5_Decimal(metadata.GetQuery("/app1/ifd/exif/{ushort=37386}"))
+                getData = EXIF_TYPE_5_Decimal(metadata.GetQuery("/app1/ifd/exif/{ushort=37386}"))
                 ' Focal length is also cut to 5 characters, so 1875/100 gives "18.75mm".
-                If getData <> Nothing Then GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_FocalLength & Strings.Left(getData, 5) & "mm"
+                If getData <> Nothing Then GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_FocalLength & Strings.Left(getData, 5) & "mm"
 
                 '光源
                 '=======================
@@ -205,7 +205,7 @@ Partial Public Class WindowMain
                         Case "255" : getData = My.Resources.UI_Text.EXIF_Other
                         Case Else : getData = My.Resources.UI_Text.EXIF_Unknown
                     End Select
-                    GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_LightSource & getData.Trim
+                    GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_LightSource & getData.Trim
                 End If
 
             Catch ex As Exception
@@ -288,7 +288,7 @@ Partial Public Class WindowMain
                         End Select
                         getData &= My.Resources.UI_Text.EXIF_FlashMode_FlashDidNotFire
                     End If
-                    GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_FlashMode & getData.Trim
+                    GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_FlashMode & getData.Trim
                 End If
             Catch ex As Exception
 
@@ -329,7 +329,7 @@ Partial Public Class WindowMain
                         Case "255" : getData = My.Resources.UI_Text.EXIF_Unknown
                         Case Else : getData = My.Resources.UI_Text.EXIF_Other
                     End Select
-                    GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_MeteringMode & getData.Trim
+                    GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_MeteringMode & getData.Trim
                 End If
             Catch ex As Exception
             End Try
@@ -342,7 +342,7 @@ Partial Public Class WindowMain
                 If getData <> Nothing Then
                     ' The raw ISO tag value is shown as is, with an "ISO-" prefix.
                     getData = "ISO-" & getData
-                    GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_IsoSpeed & getData.Trim
+                    GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_IsoSpeed & getData.Trim
                 End If
             Catch ex As Exception
 
@@ -358,7 +358,7 @@ Partial Public Class WindowMain
                         Case "2" : getData = My.Resources.UI_Text.EXIF_Contrast_Hard
                         Case Else : getData = My.Resources.UI_Text.EXIF_Unknown
                     End Select
-                    GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_Contrast & getData.Trim
+                    GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_Contrast & getData.Trim
                 End If
             Catch ex As Exception
             End Try
@@ -373,7 +373,7 @@ Partial Public Class WindowMain
                         Case "2" : getData = My.Resources.UI_Text.EXIF_Saturation_High
                         Case Else : getData = My.Resources.UI_Text.EXIF_Unknown
                     End Select
-                    GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_Saturation & getData.Trim
+                    GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_Saturation & getData.Trim
                 End If
             Catch ex As Exception
             End Try
@@ -387,7 +387,7 @@ Partial Public Class WindowMain
                         Case "1" : getData = My.Resources.UI_Text.EXIF_Manual
                         Case Else : getData = My.Resources.UI_Text.EXIF_Unknown
                     End Select
-                    GetImageMatadata &= "    " & My.Resources.UI_Text.EXIF_WhiteBalance & getData.Trim
+                    GetImageMetadata &= "    " & My.Resources.UI_Text.EXIF_WhiteBalance & getData.Trim
                 End If
             Catch ex As Exception
             End Try
@@ -399,7 +399,7 @@ Partial Public Class WindowMain
     ''' next 4 the denominator, each a signed Int32. For example, -2/3 gives "-0.666666666666667". A
     ''' zero value returns Nothing, and any conversion or division exception also returns Nothing.
     ''' </summary>
-    Private Function EXIF_CYPE_10_Decimal(ByVal value As Long) As String
+    Private Function EXIF_TYPE_10_Decimal(ByVal value As Long) As String
         Try
             If value = Nothing Then Return Nothing
             Return ((CDbl(BitConverter.ToInt32(BitConverter.GetBytes(value), 0))) / (CDbl(BitConverter.ToInt32(BitConverter.GetBytes(value), 4)))).ToString
@@ -413,7 +413,7 @@ Partial Public Class WindowMain
     ''' Anything else is shown as the plain quotient, so 10/1 gives "10". A zero value returns
     ''' Nothing.
     ''' </summary>
-    Private Function EXIF_CYPE_5_String(ByVal value As ULong) As String
+    Private Function EXIF_TYPE_5_String(ByVal value As ULong) As String
         If value = Nothing Then Return Nothing
         ' A zero denominator gives Infinity or NaN, which the Decimal constructor rejects by
         ' throwing. The caller's Try then skips the rest of that block.
@@ -428,7 +428,7 @@ Partial Public Class WindowMain
     ''' Same split as the unsigned rational above, but always the plain quotient. For example, 28/10
     ''' gives "2.8" and 50/1 gives "50".
     ''' </summary>
-    Private Function EXIF_CYPE_5_Decimal(ByVal value As ULong) As String
+    Private Function EXIF_TYPE_5_Decimal(ByVal value As ULong) As String
         If value = Nothing Then Return Nothing
         Return (CDbl(value And &HFFFFFFFFL) / (CDbl((value And CLng(&HFFFFFFFF00000000)) >> 32))).ToString
     End Function
@@ -649,7 +649,7 @@ Partial Public Class WindowMain
             Dim Frame As Media.Imaging.BitmapFrame, Info As String
             Using Stream As New FileStream(Image.FileName, FileMode.Open, FileAccess.Read, FileShare.Read)
                 Frame = Media.Imaging.BitmapFrame.Create(Stream, Media.Imaging.BitmapCreateOptions.None, Media.Imaging.BitmapCacheOption.None)
-                Info = Image.Name & "    " & Frame.PixelWidth & " x " & Frame.PixelHeight & GetImageMatadata(Frame.Metadata)
+                Info = Image.Name & "    " & Frame.PixelWidth & " x " & Frame.PixelHeight & GetImageMetadata(Frame.Metadata)
             End Using
             ShowSourceImage(Image)
             DockImageInfo.Children.Clear()
@@ -678,10 +678,10 @@ Partial Public Class WindowMain
     Private Sub ButtonAutoSize_Click(sender As Object, e As RoutedEventArgs) Handles ButtonAutoSize.Click
         If Image_source.Source IsNot Nothing Then Slider_zoom.Value = 1
     End Sub
-    Private Sub ButtonRoate_Click(sender As Object, e As RoutedEventArgs) Handles ButtonRoateL.Click, ButtonRoateR.Click
+    Private Sub ButtonRotate_Click(sender As Object, e As RoutedEventArgs) Handles ButtonRotateL.Click, ButtonRotateR.Click
         If Image_source.Source Is Nothing Then Exit Sub
         Dim Image As T_Image = ListBox_ImageList.SelectedItem
-        If sender Is ButtonRoateL Then
+        If sender Is ButtonRotateL Then
             Image.Rotation = (Image.Rotation + 270) Mod 360
         Else
             Image.Rotation = (Image.Rotation + 90) Mod 360
@@ -779,7 +779,7 @@ Partial Public Class WindowMain
     ''' </summary>
     Private Function GetApplySetting() As T_ApplySetting
         Dim Size As Integer = Slider_ImageSize.Value
-        GetApplySetting = New T_ApplySetting With {.Style = ListBox_ColorStyle.SelectedIndex, .Level = EffectLevel.Level, .Light = Slider_Light.Value, .WhiteBalance = Slider_WhiteBlance.Value}
+        GetApplySetting = New T_ApplySetting With {.Style = ListBox_ColorStyle.SelectedIndex, .Level = EffectLevel.Level, .Light = Slider_Light.Value, .WhiteBalance = Slider_WhiteBalance.Value}
         If Size < Slider_ImageSize.Maximum Then GetApplySetting.ResizeW = MySetting.ResizeList(Size).W
     End Function
     Private Sub Button_Apply_Click(sender As Object, e As RoutedEventArgs) Handles Button_Apply.Click
