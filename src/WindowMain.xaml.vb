@@ -79,12 +79,12 @@ Partial Public Class WindowMain
                             ' 8-9, hour 11-12, minute 14-15, second 17-18), so the separator
                             ' characters are never checked. If parsing fails, the raw tag text is
                             ' shown unchanged.
-                            Dim D As New DateTime(Integer.Parse((getData).Substring(0, 4)),
-                                                Integer.Parse((getData).Substring(5, 2)),
-                                                Integer.Parse((getData).Substring(8, 2)),
-                                                Integer.Parse((getData).Substring(11, 2)),
-                                                Integer.Parse((getData).Substring(14, 2)),
-                                                Integer.Parse((getData).Substring(17, 2)))
+                            Dim D As New DateTime(Integer.Parse(getData.Substring(0, 4)),
+                                                Integer.Parse(getData.Substring(5, 2)),
+                                                Integer.Parse(getData.Substring(8, 2)),
+                                                Integer.Parse(getData.Substring(11, 2)),
+                                                Integer.Parse(getData.Substring(14, 2)),
+                                                Integer.Parse(getData.Substring(17, 2)))
                             ' The output format follows the current culture.
                             getData = D.ToString
                         Catch ex As Exception
@@ -402,7 +402,7 @@ Partial Public Class WindowMain
     Private Function EXIF_TYPE_10_Decimal(ByVal value As Long) As String
         Try
             If value = Nothing Then Return Nothing
-            Return ((CDbl(BitConverter.ToInt32(BitConverter.GetBytes(value), 0))) / (CDbl(BitConverter.ToInt32(BitConverter.GetBytes(value), 4)))).ToString
+            Return (BitConverter.ToInt32(BitConverter.GetBytes(value), 0) / BitConverter.ToInt32(BitConverter.GetBytes(value), 4)).ToString
         Catch ex As Exception
             Return Nothing
         End Try
@@ -417,7 +417,7 @@ Partial Public Class WindowMain
         If value = Nothing Then Return Nothing
         ' A zero denominator gives Infinity or NaN, which the Decimal constructor rejects by
         ' throwing. The caller's Try then skips the rest of that block.
-        Dim r As New Decimal((CDbl(value And &HFFFFFFFFL) / (CDbl((value And CLng(&HFFFFFFFF00000000)) >> 32))))
+        Dim r As New Decimal((value And &HFFFFFFFFL) / ((value And &HFFFFFFFF00000000) >> 32))
         If r < 1 Then
             r = 1 / r
             Return "1/" & Convert.ToInt32(r)
@@ -430,7 +430,7 @@ Partial Public Class WindowMain
     ''' </summary>
     Private Function EXIF_TYPE_5_Decimal(ByVal value As ULong) As String
         If value = Nothing Then Return Nothing
-        Return (CDbl(value And &HFFFFFFFFL) / (CDbl((value And CLng(&HFFFFFFFF00000000)) >> 32))).ToString
+        Return ((value And &HFFFFFFFFL) / ((value And &HFFFFFFFF00000000) >> 32)).ToString
     End Function
 
     Private Sub Button_open_Click(sender As Object, e As RoutedEventArgs)
@@ -752,8 +752,7 @@ Partial Public Class WindowMain
             Dim PicH As Integer = BitConverter.ToInt32(intByte, 0)
             ReDim intByte(fileStream1.Length - 8)
             fileStream1.Read(intByte, 0, intByte.Length)
-            Dim returnSource As System.Windows.Media.Imaging.BitmapSource = Media.Imaging.BitmapSource.Create(PicW, PicH, DpiX, DpiY, System.Windows.Media.PixelFormats.Bgra32, Nothing, intByte, PicW * 4)
-            Return (returnSource)
+            Return Media.Imaging.BitmapSource.Create(PicW, PicH, DpiX, DpiY, System.Windows.Media.PixelFormats.Bgra32, Nothing, intByte, PicW * 4)
         Finally
             fileStream1.Close()
             fileStream1.Dispose()
